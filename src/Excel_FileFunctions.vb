@@ -158,8 +158,8 @@ Module Excel_FileFunctions
             Thing = objThing
 
             AddRowToWorksheet( _
-            {Thing.Name, Thing.Pours(1), _
-             Thing.Pours(2), Thing.Pours(3), _
+            {Thing.Name, Thing.PS_Pours(1), _
+             Thing.PS_Pours(2), Thing.PS_Pours(3), _
              Thing.TotalUsed_Oz.ToString("N2"), Thing.BottleSize, Thing.UnitsUsed().ToString("N2"), _
              Thing.CostPerOz.ToString("N4"), Thing.TotalRetail.ToString("N2"), Thing.TotalCost.ToString("N2"), _
              Thing.Profit().ToString("N2")}, _
@@ -214,7 +214,7 @@ Module Excel_FileFunctions
             Dim Thing As objPourReport_Cocktails
             Thing = objThing
             AddRowToWorksheet( _
-                    {Thing.Name, Thing.Pours(1), Thing.Pours(2), Thing.Pours(3), _
+                    {Thing.Name, Thing.PS_Pours(1), Thing.PS_Pours(2), Thing.PS_Pours(3), _
                          Thing.TotalRetail.ToString("N2"), Thing.TotalCost.ToString("N2"), _
                          Thing.Profit().ToString("N2")}, _
                          xlWorkSheet1, RowIndex, 1)
