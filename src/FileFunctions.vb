@@ -112,7 +112,7 @@ Module FileFunctions
             Dim diTemp As IO.DirectoryInfo
 
             For Each diTemp In aryDi
-                Lst.Add(diTemp.ToString)
+                Lst.Add(diTemp.Name)
             Next
         Catch ex As Exception
             Return Nothing
@@ -143,7 +143,7 @@ Module FileFunctions
             Dim FileInfo As IO.FileInfo
 
             For Each FileInfo In aryfi
-                Lst.Add(FileInfo.ToString)
+                Lst.Add(FileInfo.Name)
             Next
         Catch ex As Exception
             Return Nothing
