@@ -193,7 +193,7 @@ Module Database_Pull
                 .Add({temp_brand.Name, temp_brand(1), temp_brand(2), temp_brand(3), temp_brand.TotalUsed_Oz.ToString("N2"), temp_brand.BottleSize, temp_brand.UnitsUsed.ToString("N2"), temp_brand.CostPerOz.ToString("N4"), temp_brand.TotalRetail.ToString("N2"), temp_brand.TotalCost.ToString("N2"), temp_brand.Profit.ToString("N2")})
             Next
             With PourReport
-                temp_list.Add({"Totals:", .TotalPours_Brand(1), .TotalPours_Brand(2), .TotalPours_Brand(3), .TotalOzsUsed.ToString("N2"), "", .TotalUnitsUsed.ToString("N2"), "", .TotalRetail.ToString("N2"), .TotalCost.ToString("N2"), .TotalProfit_Brands.ToString("N2")})
+                temp_list.Add({"Totals:", .TotalPours_Brand(1), .TotalPours_Brand(2), .TotalPours_Brand(3), .TotalOzsUsed.ToString("N2"), "", .TotalUnitsUsed.ToString("N2"), "", .TotalRetail_Brands.ToString("N2"), .TotalCost_Brands.ToString("N2"), .TotalProfit_Brands.ToString("N2")})
             End With
 
             .Add({""})

@@ -28,9 +28,9 @@ Module FileFunctions
     End Function
     Friend Function GetFileOrDirectoryNameFromPath(ByVal path As String) As String
         ' Nothing compares equal to "", so an empty path also returns Nothing. A path without "\"
-        ' is returned whole.
+        ' or "/" is returned whole.
         If path <> Nothing Then
-            Return path.Substring(path.LastIndexOf("\") + 1)
+            Return path.Substring(path.LastIndexOfAny({"\"c, "/"c}) + 1)
         Else
             Return Nothing
         End If

@@ -86,7 +86,7 @@ Public Class objPourReport
     ''' Only brands are counted, because cocktails carry no volume.
     ''' </summary>
     Public Function TotalOzsUsed() As Decimal
-        Dim iTotalOzs As Integer = 0
+        Dim iTotalOzs As Decimal = 0
         For Each brand As objPourReport_Brands In Brands
             iTotalOzs += brand.TotalUsed_Oz
         Next
@@ -95,7 +95,7 @@ Public Class objPourReport
     End Function
 
     Public Function TotalUnitsUsed() As Decimal
-        Dim iTotalUnits As Integer = 0
+        Dim iTotalUnits As Decimal = 0
         For Each brand As objPourReport_Brands In Brands
             iTotalUnits += brand.UnitsUsed
         Next

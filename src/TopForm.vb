@@ -55,7 +55,7 @@ Public Class TopForm
     End Sub
 
     Private Sub FixDataFilesToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles FixDataFilesToolStripMenuItem.Click
-
+        ReportFix_FileFunctions.FixDataFiles(CustomerDataDirectory, FixedReportPath)
     End Sub
 
 End Class
