@@ -4,7 +4,7 @@
 # reports' CVS folder, becomes a real folder with "/" for "\", and beside it a symlink named as the
 # code names it, backslashes and all: under MONO_IOMAP=all, file streams map the "\" of such a
 # relative path, and Directory calls take it as one literal name. The customers folder gets the
-# sample customer Sample_Bar.
+# sample customer Sample_Bar, and each folder in it such a symlink too.
 set -e
 stubs=$(cd "$(dirname "$0")" && pwd)
 cd "${1:-.}"
@@ -12,5 +12,8 @@ cd "${1:-.}"
   real=${win//\\//}
   mkdir -p "$real"
   ln -sfn "$real" "$win"
-  case "$real" in */customers) cp -r "$stubs/Sample_Bar" "$real/";; esac
+  case "$real" in */customers)
+    cp -r "$stubs/Sample_Bar" "$real/"
+    for dir in "$real"/*/; do dir=${dir%/}; ln -sfn "$dir" "$win\\${dir##*/}"; done;;
+  esac
 done

@@ -38,9 +38,9 @@ Public Class JobTests
         Folder = Drive
         Assert.Equal("C:\Program Files\TORSATRA\Zenrebex\customers\Sample_Bar: Select Customer File Data Directory (Usually C:\Program Files\TORSATRA\Zenrebex\customers\**YOUR NAME**)" & vbLf & "No data files in that directory", Answering(AddressOf Form.SetCustomerDirectoryToolStripMenuItem.PerformClick))
         Assert.False(IO.File.Exists(Ini))
-        Folder = Bar()
-        Assert.EndsWith("Fixed 1 data files", Answering(AddressOf Form.SetCustomerDirectoryToolStripMenuItem.PerformClick))
-        Assert.EndsWith(vbTab & Folder, IO.File.ReadAllLines(Ini)(1))
+        Folder = Nothing
+        Assert.EndsWith("Fixed 2 data files", Answering(AddressOf Form.SetCustomerDirectoryToolStripMenuItem.PerformClick))
+        Assert.EndsWith(vbTab & "C:\Program Files\TORSATRA\Zenrebex\customers\Sample_Bar", IO.File.ReadAllLines(Ini)(1))
     End Sub
 
     <Fact>

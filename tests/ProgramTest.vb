@@ -13,7 +13,7 @@ Public MustInherit Class ProgramTest
 
     Protected ReadOnly Drive As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
     Protected ReadOnly Ini As String = Application.StartupPath & "/data.ini"
-    ''' <summary>The folder that the folder dialog answers with.</summary>
+    ''' <summary>The folder that the folder dialog answers with; Nothing keeps the one it preselects.</summary>
     Protected Folder As String
 
     Sub New()
@@ -56,7 +56,7 @@ Public MustInherit Class ProgramTest
                         ElseIf owner IsNot Nothing Then
                             Dim fbd As FolderBrowserDialog = owner.GetValue(f)
                             texts.Add(fbd.SelectedPath & ": " & fbd.Description)
-                            fbd.SelectedPath = Folder
+                            If Folder IsNot Nothing Then fbd.SelectedPath = Folder
                             f.DialogResult = DialogResult.OK
                         End If
                     Next
