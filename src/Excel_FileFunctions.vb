@@ -39,21 +39,26 @@ Module Excel_FileFunctions
         ' fill a range with data    
 
         Dim row As Integer, col As Integer
-        ' The last grid row is not exported. Grid indexes start at 0 and worksheet cells start at
-        ' 1, hence the +1.
-        For row = 0 To DataGridView1.RowCount - 2
-            For col = 0 To DataGridView1.ColumnCount - 1
-                ws.Cells(row + 1, col + 1) = DataGridView1.Item(col, row).Value.ToString
+        Try
+            ' The last grid row is not exported. Grid indexes start at 0 and worksheet cells start
+            ' at 1, hence the +1. An empty cell is written as "".
+            For row = 0 To DataGridView1.RowCount - 2
+                For col = 0 To DataGridView1.ColumnCount - 1
+                    ws.Cells(row + 1, col + 1) = Convert.ToString(DataGridView1.Item(col, row).Value)
+                Next
             Next
-        Next
 
-        ws.SaveAs(FileToSaveAs, Excel.XlFileFormat.xlExcel5)
-        WB.Close()
-        ExcelApp.Quit()
-        'Release the objects to free  up resources held by COM objects.
-        releaseObject(ExcelApp)
-        releaseObject(WB)
-        releaseObject(ws)
+            ws.SaveAs(FileToSaveAs, Excel.XlFileFormat.xlExcel5)
+        Finally
+            ' Excel is ended even when the fill or the save fails; an unsaved workbook closes
+            ' without asking.
+            WB.Close(False)
+            ExcelApp.Quit()
+            'Release the objects to free  up resources held by COM objects.
+            releaseObject(ExcelApp)
+            releaseObject(WB)
+            releaseObject(ws)
+        End Try
     End Sub
 
     ''' <summary>

@@ -118,7 +118,7 @@ Public Class Excel_SpreadSheet
     Public Sub AddListToWorkSheet(ByVal WorkSheet As Excel.Worksheet, ByVal Starting_Row As Integer, ByVal Starting_Column As Integer, ByVal slist As List(Of Object), Optional ByVal BoldHeader As Boolean = False, Optional ByVal BoldFooter As Boolean = False)
         Dim x_stop As Integer = Starting_Column + slist(0).GetUpperBound(0)
         Dim y_stop As Integer = Starting_Row + slist.Count - 1
-        Dim sarr(y_stop, x_stop) As String
+        Dim sarr(y_stop - Starting_Row, x_stop - Starting_Column) As String
         For rows As Integer = 0 To y_stop - Starting_Row
             For cols As Integer = 0 To x_stop - Starting_Column
                 sarr(rows, cols) = slist(rows)(cols)
@@ -127,14 +127,14 @@ Public Class Excel_SpreadSheet
         StringArrayToWorkSheet(WorkSheet, Starting_Row, Starting_Column, sarr, BoldHeader, BoldFooter)
     End Sub
     Public Sub StringArrayToWorkSheet(ByVal WorkSheet As Excel.Worksheet, ByVal Starting_Row As Integer, ByVal Starting_Column As Integer, ByVal sarr As String(,), Optional ByVal BoldHeader As Boolean = False, Optional ByVal BoldFooter As Boolean = False)
-        Dim Location As Excel.Range = WorkSheet.Range(CellIndex_To_LetterIndex(Starting_Row, Starting_Column), CellIndex_To_LetterIndex(sarr.GetUpperBound(1) + Starting_Row, Starting_Column + sarr.GetUpperBound(0)))
+        Dim Location As Excel.Range = WorkSheet.Range(CellIndex_To_LetterIndex(Starting_Row, Starting_Column), CellIndex_To_LetterIndex(sarr.GetUpperBound(0) + Starting_Row, Starting_Column + sarr.GetUpperBound(1)))
         Location.Value = sarr
         If BoldHeader Then
-            Location = WorkSheet.Range(CellIndex_To_LetterIndex(Starting_Row, Starting_Column), CellIndex_To_LetterIndex(Starting_Row, Starting_Column + sarr.GetUpperBound(0)))
+            Location = WorkSheet.Range(CellIndex_To_LetterIndex(Starting_Row, Starting_Column), CellIndex_To_LetterIndex(Starting_Row, Starting_Column + sarr.GetUpperBound(1)))
             Location.Font.Bold = True
         End If
         If BoldFooter Then
-            Location = WorkSheet.Range(CellIndex_To_LetterIndex(sarr.GetUpperBound(1) + Starting_Row, Starting_Column), CellIndex_To_LetterIndex(sarr.GetUpperBound(1) + Starting_Row, Starting_Column + sarr.GetUpperBound(0)))
+            Location = WorkSheet.Range(CellIndex_To_LetterIndex(sarr.GetUpperBound(0) + Starting_Row, Starting_Column), CellIndex_To_LetterIndex(sarr.GetUpperBound(0) + Starting_Row, Starting_Column + sarr.GetUpperBound(1)))
             Location.Font.Bold = True
         End If
     End Sub
@@ -166,9 +166,6 @@ Public Class Excel_SpreadSheet
 
 
     Sub Test()
-        Dim xlApp As New Excel.Application
-        Dim xlWorkBook As Excel.Workbook = xlApp.Workbooks.Add(Type.Missing)
-        Dim xlWorkSheet As Excel.Worksheet = xlWorkBook.Worksheets.Item(1)
         Dim sarr(1, 1) As Object
         sarr(0, 0) = 1
         sarr(0, 1) = 2

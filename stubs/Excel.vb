@@ -68,7 +68,7 @@ Namespace Microsoft.Office.Interop.Excel
             Sheets(1).SaveAs(Filename)
         End Sub
 
-        Public Sub Close()
+        Public Sub Close(Optional ByVal SaveChanges As Object = Nothing)
         End Sub
     End Class
 
