@@ -40,7 +40,7 @@ Module FileFunctions
     End Sub
     ''' <summary>
     ''' Copies only top-level files. File.Copy does not overwrite, and any error ends the loop
-    ''' quietly, leaving earlier copies in place.
+    ''' and reaches the caller, leaving earlier copies in place.
     ''' </summary>
     Friend Sub CopyFilestoDirectory(ByVal SourceDirectory As String, ByVal DestinationDirectory As String)
         Try
@@ -51,7 +51,7 @@ Module FileFunctions
                 System.IO.File.Copy(FilesInDirectory(i), DestinationDirectory & "\" & FilesInDirectory(i).Substring(FilesInDirectory(i).LastIndexOf("\") + 1))
             Next
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
     ''' <summary>
@@ -72,7 +72,7 @@ Module FileFunctions
     ''' Nothing or "" returns "".
     ''' </summary>
     Friend Function RemoveIllegalCharsfromFilename(ByVal filename As String)
-        Dim arr() As Char = New Char() {Chr(0), Chr(&H1), Chr(&H2), Chr(&H3), Chr(&H4), Chr(&H5), Chr(&H6), Chr(&H7), Chr(&H8), Chr(&H9), Chr(&HA), Chr(&HB), Chr(&HC), Chr(&HD), Chr(&HE), Chr(&HF), Chr(&H10), Chr(&H11), Chr(&H12), Chr(&H13), Chr(&H14), Chr(&H15), Chr(&H16), Chr(&H17), Chr(&H18), Chr(&H19), Chr(&H1A), Chr(&H1B), Chr(&H1C), Chr(&H1D), Chr(&H1E), Chr(&H1F), "<", ">", ":", "/", "\", "|", "?", "*", Chr(&H7F)}
+        Dim arr() As Char = New Char() {Chr(0), Chr(&H1), Chr(&H2), Chr(&H3), Chr(&H4), Chr(&H5), Chr(&H6), Chr(&H7), Chr(&H8), Chr(&H9), Chr(&HA), Chr(&HB), Chr(&HC), Chr(&HD), Chr(&HE), Chr(&HF), Chr(&H10), Chr(&H11), Chr(&H12), Chr(&H13), Chr(&H14), Chr(&H15), Chr(&H16), Chr(&H17), Chr(&H18), Chr(&H19), Chr(&H1A), Chr(&H1B), Chr(&H1C), Chr(&H1D), Chr(&H1E), Chr(&H1F), "<", ">", ":", """", "/", "\", "|", "?", "*", Chr(&H7F)}
         If filename = Nothing Then Return ""
         For Each c As Char In arr
             filename = Replace(filename, c, "")
@@ -120,7 +120,7 @@ Module FileFunctions
         Return Lst
     End Function
     ''' <summary>
-    ''' Errors while listing return Nothing.
+    ''' No extension lists every file. Errors while listing return Nothing.
     ''' </summary>
     Friend Function GetFilesInDirectory(ByVal directory As String, Optional ByVal extension As String = "") As List(Of String)
         Dim Lst As New List(Of String)
@@ -139,7 +139,7 @@ Module FileFunctions
 
         Try
             Dim di As New IO.DirectoryInfo(directory)
-            Dim aryfi As IO.FileInfo() = di.GetFiles(extension)
+            Dim aryfi As IO.FileInfo() = di.GetFiles(If(extension = "", "*", extension))
             Dim FileInfo As IO.FileInfo
 
             For Each FileInfo In aryfi

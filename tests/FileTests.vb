@@ -46,7 +46,9 @@ Public Class FileTests
         For Each extension In {"ebd", ".ebd", "*.ebd"}
             Assert.Equal({"A.ebd"}, GetFilesInDirectory(Drive, extension))
         Next
+        Assert.Equal({"A.ebd", "b.txt"}, GetFilesInDirectory(Drive).OrderBy(Function(f) f))
         Assert.Null(GetFilesInDirectory(Drive & "/Gone", "ebd"))
+        Assert.Throws(Of IO.DirectoryNotFoundException)(Sub() CopyFilestoDirectory(Drive & "/Gone", Drive))
         Assert.Equal({"a.b", "ab"}, {RemoveExtension("a.b.ebd"), RemoveExtension("ab")})
         Assert.Equal({"Sample_Bar", "Sample Bar"}, {GetFileOrDirectoryNameFromPath("C:\x\Sample_Bar"), GetFileOrDirectoryNameFromPath("C:\x/Sample Bar")})
     End Sub
