@@ -19,12 +19,11 @@ Module Database_Pull
 
     Friend Function DBRead_Report(ByVal DataFile As String) As objPourReport
         Dim DataArray = ReadBinaryFiletoArray(DataFile)
-        Dim CustomerName As String
-        Dim ReportStartDate As DateTime = New DateTime(599264352000000000L).AddDays(BitConverter.ToDouble(DataArray, 0)) 'gives files date Start time
+        Dim ReportEndTime As DateTime = New DateTime(599264352000000000L).AddDays(BitConverter.ToDouble(DataArray, 0)) 'gives files end time
         ' The second timestamp is read at byte (6 * 365) + 5 = 2195. Both timestamps are a day
         ' count stored as a Double, with the fraction giving the time of day, added to a fixed
         ' base tick count.
-        Dim ReportStartTime As DateTime = New DateTime(599264352000000000L).AddDays(BitConverter.ToDouble(DataArray, (6 * 365) + 5)) 'gives files date
+        Dim ReportStartTime As DateTime = New DateTime(599264352000000000L).AddDays(BitConverter.ToDouble(DataArray, (6 * 365) + 5)) 'gives files start time
         Dim temp_name(30) As Byte
         Dim temp_value(3) As Byte
         Dim NameStart As Integer = 2628
@@ -45,8 +44,7 @@ Module Database_Pull
                 temp_name(temp_d_start) = DataArray(DataPoint)
                 DataPoint += 1
             Next
-            CustomerName = System.Text.Encoding.ASCII.GetString(temp_name).Trim 'get customer name
-            temp_pourdata.Name = System.Text.Encoding.ASCII.GetString(temp_name).Trim 'get customer name
+            temp_pourdata.Name = System.Text.Encoding.ASCII.GetString(temp_name).Trim 'get item name
             ' These 43 bytes are not read.
             DataPoint += 43
             For j = 1 To 3
@@ -56,7 +54,7 @@ Module Database_Pull
                 Next
                 ' Only the low two bytes of each 4-byte count are used, so a count tops out at
                 ' 65535. j is the pour station, 1 to 3.
-                temp_pourdata(j) = CInt(temp_value(0)) + (CInt(temp_value(1) * 256)) 'get pour count value
+                temp_pourdata(j) = temp_value(0) + temp_value(1) * 256 'get pour count value
             Next
             For j = 1 To 3
                 For i = 0 To 3
@@ -77,7 +75,7 @@ Module Database_Pull
             ' Move past the fifth ingredient slot.
             DataPoint += 4
 
-            'get ingredient names here set temp_pordata.Ingamount(x)
+            'get ingredient amounts, temp_pourdata.IngAmount(ingredient, pour station)
 
             For k = 0 To 4 'amount of ingredients
                 For i = 1 To 3 ' pour station
@@ -111,7 +109,7 @@ Module Database_Pull
         ' The customer name comes from the parent folder of the data file, with underscores turned
         ' into spaces.
         Dim CustName As String = GetFileOrDirectoryNameFromPath(GetDirectoryfromFilename(DataFile)).Replace("_", " ")
-        Return DB_GenerateCorrectedReport(pourlist, CustName, ReportStartTime, ReportStartDate)
+        Return DB_GenerateCorrectedReport(pourlist, CustName, ReportStartTime, ReportEndTime)
     End Function
 
     Friend Function DB_GenerateCorrectedReport(ByVal PourList As List(Of objPourCount), ByVal CustomerName As String, ByVal StartTime As DateTime, ByVal EndTime As DateTime) As objPourReport
@@ -188,8 +186,7 @@ Module Database_Pull
             .Add({"Pour Times: " & PourReport.StartTime & "-" & PourReport.EndTime})
             .Add({""})
             .Add({"Brand Name", "Pours: PS1", "Pours: PS2", "Pours: PS3", "Poured[oz]", "Bottle Size[ml]", "Units Used", "Cost/oz", "Retail", "Cost", "Return"})
-            For Each item In PourReport.Brands
-                Dim temp_brand = item
+            For Each temp_brand In PourReport.Brands
                 .Add({temp_brand.Name, temp_brand(1), temp_brand(2), temp_brand(3), temp_brand.TotalUsed_Oz.ToString("N2"), temp_brand.BottleSize, temp_brand.UnitsUsed.ToString("N2"), temp_brand.CostPerOz.ToString("N4"), temp_brand.TotalRetail.ToString("N2"), temp_brand.TotalCost.ToString("N2"), temp_brand.Profit.ToString("N2")})
             Next
             With PourReport
@@ -198,9 +195,8 @@ Module Database_Pull
 
             .Add({""})
             .Add({"Brand Name", "Pours: PS1", "Pours: PS2", "Pours: PS3", "Retail", "Cost", "Return"})
-            For Each item In PourReport.Cocktails
-                Dim temp_brand = item
-                .Add({temp_brand.Name, temp_brand(1), temp_brand(2), temp_brand(3), temp_brand.TotalRetail.ToString("N2"), temp_brand.TotalCost.ToString("N2"), temp_brand.Profit.ToString("N2")})
+            For Each temp_cocktail In PourReport.Cocktails
+                .Add({temp_cocktail.Name, temp_cocktail(1), temp_cocktail(2), temp_cocktail(3), temp_cocktail.TotalRetail.ToString("N2"), temp_cocktail.TotalCost.ToString("N2"), temp_cocktail.Profit.ToString("N2")})
             Next
             With PourReport
                 temp_list.Add({"Totals:", .TotalPours_Cocktails(1), .TotalPours_Cocktails(2), .TotalPours_Cocktails(3), .TotalRetail_Cocktails.ToString("N2"), .TotalCost_Cocktails.ToString("N2"), .TotalProfit_Cocktails.ToString("N2")})
@@ -273,8 +269,7 @@ Module Database_Pull
         temp_writer.WriteLine("Pour Times: " & PourReport.StartTime & "-" & PourReport.EndTime)
         temp_writer.WriteLine("")
         temp_writer.WriteLine("Brand Name" & vbTab & "Pours: PS1" & vbTab & "Pours: PS2" & vbTab & "Pours: PS3" & vbTab & "Poured[oz]" & vbTab & "Bottle Size[ml]" & vbTab & "Units Used" & vbTab & "Cost/oz" & vbTab & "Retail" & vbTab & "Cost" & vbTab & "Return")
-        For Each item In PourReport.Brands
-            Dim temp_brand = item
+        For Each temp_brand In PourReport.Brands
             temp_writer.WriteLine(temp_brand.Name & vbTab & temp_brand(1) & vbTab & temp_brand(2) & vbTab & temp_brand(3) & vbTab & temp_brand.TotalUsed_Oz.ToString("N2") & vbTab & temp_brand.BottleSize & vbTab & temp_brand.UnitsUsed.ToString("N2") & vbTab & temp_brand.CostPerOz.ToString("N4") & vbTab & temp_brand.TotalRetail.ToString("N2") & vbTab & temp_brand.TotalCost.ToString("N2") & vbTab & temp_brand.Profit.ToString("N2"))
         Next
         With PourReport
@@ -282,9 +277,8 @@ Module Database_Pull
         End With
         temp_writer.WriteLine()
         temp_writer.WriteLine("Cocktail Name" & vbTab & "Pours: PS1" & vbTab & "Pours: PS2" & vbTab & "Pours: PS3" & vbTab & "Retail" & vbTab & "Cost" & vbTab & "Return")
-        For Each item In PourReport.Cocktails
-            Dim temp_brand = item
-            temp_writer.WriteLine(temp_brand.Name & vbTab & temp_brand(1) & vbTab & temp_brand(2) & vbTab & temp_brand(3) & vbTab & temp_brand.TotalRetail.ToString("N2") & vbTab & temp_brand.TotalCost.ToString("N2") & vbTab & temp_brand.Profit.ToString("N2"))
+        For Each temp_cocktail In PourReport.Cocktails
+            temp_writer.WriteLine(temp_cocktail.Name & vbTab & temp_cocktail(1) & vbTab & temp_cocktail(2) & vbTab & temp_cocktail(3) & vbTab & temp_cocktail.TotalRetail.ToString("N2") & vbTab & temp_cocktail.TotalCost.ToString("N2") & vbTab & temp_cocktail.Profit.ToString("N2"))
         Next
         With PourReport
             temp_writer.WriteLine("Totals:" & vbTab & .TotalPours_Cocktails(1) & vbTab & .TotalPours_Cocktails(2) & vbTab & .TotalPours_Cocktails(3) & vbTab & .TotalRetail_Cocktails.ToString("N2") & vbTab & .TotalCost_Cocktails.ToString("N2") & vbTab & .TotalProfit_Cocktails.ToString("N2"))
@@ -298,8 +292,7 @@ Module Database_Pull
     Friend Sub PourReportToExcelDoc(ByVal PourReport As objPourReport, ByVal filename As String)
         ' Only the brand rows and their totals go to the sheet. Cocktails are not exported here.
         Dim temp_list As New List(Of Object)
-        For Each item In PourReport.Brands
-            Dim temp_brand = item
+        For Each temp_brand In PourReport.Brands
             temp_list.Add({temp_brand.Name, temp_brand(1), temp_brand(2), temp_brand(3), temp_brand.TotalUsed_Oz.ToString("N2"), temp_brand.BottleSize, temp_brand.UnitsUsed.ToString("N2"), temp_brand.CostPerOz.ToString("N4"), temp_brand.TotalRetail.ToString("N2"), temp_brand.TotalCost.ToString("N2"), temp_brand.Profit.ToString("N2")})
         Next
         With PourReport
