@@ -4,7 +4,7 @@ Imports Excel = Microsoft.Office.Interop.Excel
 Module Excel_FileFunctions
 
     Public Function GetExcelVersion() As Integer
-        Dim Major As Integer
+        Dim Build As Integer
         Dim appObj = Nothing
         Dim Version As Integer = 0
         Try
@@ -12,7 +12,7 @@ Module Excel_FileFunctions
             ' Version from it before releasing it.
             appObj = CreateObject("Excel.Application")
             Version = appObj.Version
-            Major = appObj.Build
+            Build = appObj.Build
         Catch ex As Exception
         Finally
             Try
@@ -158,19 +158,15 @@ Module Excel_FileFunctions
         RowIndex = 5
         Dim BrandSectionStart As Integer
         BrandSectionStart = RowIndex
-        For Each objThing In PourReport.Brands
-            Dim Thing As objPourReport_Brands
-            Thing = objThing
-
+        For Each Brand As objPourReport_Brands In PourReport.Brands
             AddRowToWorksheet( _
-            {Thing.Name, Thing.PS_Pours(1), _
-             Thing.PS_Pours(2), Thing.PS_Pours(3), _
-             Thing.TotalUsed_Oz.ToString("N2"), Thing.BottleSize, Thing.UnitsUsed().ToString("N2"), _
-             Thing.CostPerOz.ToString("N4"), Thing.TotalRetail.ToString("N2"), Thing.TotalCost.ToString("N2"), _
-             Thing.Profit().ToString("N2")}, _
+            {Brand.Name, Brand.PS_Pours(1), _
+             Brand.PS_Pours(2), Brand.PS_Pours(3), _
+             Brand.TotalUsed_Oz.ToString("N2"), Brand.BottleSize, Brand.UnitsUsed().ToString("N2"), _
+             Brand.CostPerOz.ToString("N4"), Brand.TotalRetail.ToString("N2"), Brand.TotalCost.ToString("N2"), _
+             Brand.Profit().ToString("N2")}, _
            xlWorkSheet1, RowIndex, 1)
             RowIndex += 1
-            Thing = Nothing
         Next
 
         ' Column K is the 11th column, matching the 11 brand fields. With no brands, the corners
@@ -215,16 +211,13 @@ Module Excel_FileFunctions
         CocktailSectionStart = RowIndex
 
 
-        For Each objThing In PourReport.Cocktails
-            Dim Thing As objPourReport_Cocktails
-            Thing = objThing
+        For Each Cocktail As objPourReport_Cocktails In PourReport.Cocktails
             AddRowToWorksheet( _
-                    {Thing.Name, Thing.PS_Pours(1), Thing.PS_Pours(2), Thing.PS_Pours(3), _
-                         Thing.TotalRetail.ToString("N2"), Thing.TotalCost.ToString("N2"), _
-                         Thing.Profit().ToString("N2")}, _
+                    {Cocktail.Name, Cocktail.PS_Pours(1), Cocktail.PS_Pours(2), Cocktail.PS_Pours(3), _
+                         Cocktail.TotalRetail.ToString("N2"), Cocktail.TotalCost.ToString("N2"), _
+                         Cocktail.Profit().ToString("N2")}, _
                          xlWorkSheet1, RowIndex, 1)
             RowIndex += 1
-            Thing = Nothing
         Next
 
         'Draw the tables borders 
@@ -255,7 +248,7 @@ Module Excel_FileFunctions
                    {"Total Retail:", "$" & PourReport.TotalRetail().ToString("N2"), _
                         "Total Cost:", "$" & PourReport.TotalCost().ToString("N2"), _
                         "Total Return:", "$" & PourReport.TotalProfit().ToString("N2"), _
-                        "Pour Cost:", Format((PourReport.PourCostPercentage()), "0.00").ToString & "%"}, _
+                        "Pour Cost:", Format(PourReport.PourCostPercentage(), "0.00") & "%"}, _
                         xlWorkSheet1, RowIndex, 2, True)
 
         'Formating
