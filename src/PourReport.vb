@@ -86,39 +86,39 @@ Public Class objPourReport
     ''' Only brands are counted, because cocktails carry no volume.
     ''' </summary>
     Public Function TotalOzsUsed() As Decimal
-        Dim iTotalOzs As Decimal = 0
+        Dim decTotalOzs As Decimal = 0
         For Each brand As objPourReport_Brands In Brands
-            iTotalOzs += brand.TotalUsed_Oz
+            decTotalOzs += brand.TotalUsed_Oz
         Next
 
-        Return iTotalOzs
+        Return decTotalOzs
     End Function
 
     Public Function TotalUnitsUsed() As Decimal
-        Dim iTotalUnits As Decimal = 0
+        Dim decTotalUnits As Decimal = 0
         For Each brand As objPourReport_Brands In Brands
-            iTotalUnits += brand.UnitsUsed
+            decTotalUnits += brand.UnitsUsed
         Next
 
-        Return iTotalUnits
+        Return decTotalUnits
     End Function
 
     Public Function TotalCost_Brands() As Decimal
-        Dim dblCost As Decimal = 0
+        Dim decCost As Decimal = 0
         For Each m In Brands
-            dblCost += m.TotalCost
+            decCost += m.TotalCost
         Next
 
-        Return dblCost
+        Return decCost
     End Function
 
     Public Function TotalCost_Cocktails() As Decimal
-        Dim dblCost As Decimal = 0
+        Dim decCost As Decimal = 0
         For Each m In Cocktails
-            dblCost += m.TotalCost
+            decCost += m.TotalCost
         Next
 
-        Return dblCost
+        Return decCost
     End Function
 
     Public Function TotalCost() As Decimal
@@ -127,21 +127,21 @@ Public Class objPourReport
     End Function
 
     Public Function TotalRetail_Brands() As Decimal
-        Dim dblRetail As Decimal = 0
+        Dim decRetail As Decimal = 0
         For Each m In Brands
-            dblRetail += m.TotalRetail
+            decRetail += m.TotalRetail
         Next
 
-        Return dblRetail
+        Return decRetail
     End Function
 
     Public Function TotalRetail_Cocktails() As Decimal
-        Dim dblRetail As Decimal = 0
+        Dim decRetail As Decimal = 0
         For Each m In Cocktails
-            dblRetail += m.TotalRetail
+            decRetail += m.TotalRetail
         Next
 
-        Return dblRetail
+        Return decRetail
     End Function
 
     Public Function TotalRetail() As Decimal
