@@ -57,7 +57,7 @@ Public Class objPourCount
     ''' <summary>
     ''' Only PS is shifted down by one; ing indexes the first dimension as given.
     ''' </summary>
-    Public Property IngAmount(ByVal ing As Decimal, ByVal PS As Integer)
+    Public Property IngAmount(ByVal ing As Integer, ByVal PS As Integer)
         'ingredient (1-4), PS (1-3)
         Get
 
