@@ -48,7 +48,7 @@ Module FileFunctions
             Dim filename As String
             For i As Integer = 0 To UBound(FilesInDirectory)
                 filename = FilesInDirectory(i).Substring(FilesInDirectory(i).LastIndexOf("\") + 1)
-                System.IO.File.Copy(FilesInDirectory(i), DestinationDirectory & "\" & FilesInDirectory(i).Substring(FilesInDirectory(i).LastIndexOf("\") + 1))
+                System.IO.File.Copy(FilesInDirectory(i), DestinationDirectory & "\" & filename)
             Next
         Catch ex As Exception
             Throw
