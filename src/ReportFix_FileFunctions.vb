@@ -47,7 +47,7 @@ Module ReportFix_FileFunctions
     ''' </summary>
     Friend Sub WriteIniFile()
         Dim oSW As New StreamWriter(Application.StartupPath & "\data.ini")
-        oSW.WriteLine("Zenrebex Report Fix v1.1")
+        oSW.WriteLine("Zenrebex Report Fix v" & TopForm.Version)
         oSW.WriteLine("Customer Data Directory:" & CTab & TopForm.CustomerDataDirectory)
         oSW.Close()
     End Sub
