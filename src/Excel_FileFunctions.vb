@@ -4,7 +4,6 @@ Imports Excel = Microsoft.Office.Interop.Excel
 Module Excel_FileFunctions
 
     Public Function GetExcelVersion() As Integer
-        Dim Build As Integer
         Dim appObj = Nothing
         Dim Version As Integer = 0
         Try
@@ -12,7 +11,6 @@ Module Excel_FileFunctions
             ' Version from it before releasing it.
             appObj = CreateObject("Excel.Application")
             Version = appObj.Version
-            Build = appObj.Build
         Catch ex As Exception
         Finally
             Try

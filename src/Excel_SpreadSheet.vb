@@ -29,11 +29,10 @@ Public Class Excel_SpreadSheet
     ''' </summary>
     Function GetExcelVersion() As Integer 'returns 0 if not installed
         Dim xlApp As Object = Nothing
-        Dim ver As Integer = 0, Build As Integer = 0
+        Dim ver As Integer = 0
         Try
             xlApp = CreateObject("Excel.Application")
             ver = xlApp.Version
-            Build = xlApp.Build
         Catch ex As System.Exception
 
         Finally
